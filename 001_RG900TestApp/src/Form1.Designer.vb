@@ -59,7 +59,7 @@ Partial Class Form1
         Me.txtReaderSN.Name = "txtReaderSN"
         Me.txtReaderSN.Size = New System.Drawing.Size(100, 20)
         Me.txtReaderSN.TabIndex = 2
-        Me.txtReaderSN.Text = "RG900-0558" & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
+        Me.txtReaderSN.Text = "RG900-0558"
         '
         'Label1
         '
