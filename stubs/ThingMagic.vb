@@ -102,9 +102,10 @@ Namespace RenleTro.RFID.ThingMagic
         End Property
 
         Public Function GetStatus(ByRef code As Byte) As Boolean
-            Status = If(Answers, ConnectionStatus.Success, ConnectionStatus.NotConnected)
+            Dim IsAnswering As Boolean = Answers
+            Status = If(IsAnswering, ConnectionStatus.Success, ConnectionStatus.NotConnected)
             code = CByte(Status)
-            Return Answers
+            Return IsAnswering
         End Function
 
         Public Function SetTimeout(ByVal milliseconds As Integer) As Boolean
