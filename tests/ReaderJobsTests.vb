@@ -42,7 +42,8 @@ Public Class ReaderJobsTests
             Assert.Equal("Disconnected", Form.lblReaderStatus.Text)
             Form.btnConnect.PerformClick()
             Dim Until As Date = Date.Now.AddSeconds(5)
-            While Form.txtLicense.Text = "" AndAlso Date.Now < Until
+            ' The key comes before the worker ends and reports the reader closed.
+            While (Form.txtLicense.Text = "" OrElse Form.lblReaderStatus.Text <> "Disconnected") AndAlso Date.Now < Until
                 System.Windows.Forms.Application.DoEvents()
                 Thread.Sleep(20)
             End While
