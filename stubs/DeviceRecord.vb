@@ -21,7 +21,7 @@ Namespace RenleTro.Utility
         End Property
 
         Public Function StatusText() As String
-            Return String.Format("{0}-{1}", SerialNumber.ToUpperInvariant(), HardwareVersion)
+            Return String.Format("{0}-{1}", If(SerialNumber, "").ToUpperInvariant(), HardwareVersion)
         End Function
     End Class
 End Namespace

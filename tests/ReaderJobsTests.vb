@@ -72,6 +72,14 @@ Public Class ReaderJobsTests
         ' The worker has ended and the reader is not connected: inventory is refused with the key.
         Dim Refusal = Assert.Throws(Of LicenseException)(Sub() Rdr.StartInventory())
         Assert.Equal(Seen(1).Substring(4), Refusal.ActivationKey)
+        ' Configured through its Uri instead, the worker connects by that address.
+        Environment.SetEnvironmentVariable("STUB_FTDI_DEVICES", "OTHER-1,tmr:///dev/ttyUSB0")
+        Dim Worker As New App.RfidReader(Serial, "") With {.Uri = "tmr:///dev/ttyUSB0"}
+        Dim UriEvents As New System.Collections.Concurrent.ConcurrentQueue(Of String)
+        AddHandler Worker.ConnectionChanged, Sub(c) UriEvents.Enqueue("Connected " & c)
+        Worker.Start()
+        WaitFor(Function() UriEvents.Count = 2)
+        Assert.Equal({"Connected True", "Connected False"}, UriEvents)
     End Sub
 
     <Fact>

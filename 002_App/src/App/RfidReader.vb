@@ -253,7 +253,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Dim ErrMsg$ = Nothing
         Res = 0
         SetState(ReaderState.NotReady)
-        If Not FindDevice(DeviceSerial, ErrMsg) Then
+        If String.IsNullOrEmpty(ReaderUri) AndAlso Not FindDevice(DeviceSerial, ErrMsg) Then
             Thread.Sleep(1000)
             Return
         End If
