@@ -39,6 +39,7 @@ Namespace RenleTro.RFID.ThingMagic
         Private ReceiveAntennas As Antennas = Antennas.Antenna1
         Private ReadPowerValue As UShort
         Private WritePowerValue As UShort
+        Private ReadOnly ProtocolValues As New Dictionary(Of ProtocolValue, Byte?)
         Private ReadOnly TagBuffer As New List(Of C1G2.RFIDTag)
 
         Public Sub Connect(ByVal connection As FTDIUSBConnection)
@@ -101,6 +102,11 @@ Namespace RenleTro.RFID.ThingMagic
             End Get
         End Property
 
+        ''' <summary>The value last sent for a protocol parameter, for a test to read back.</summary>
+        Public Function ProtocolParameter(ByVal parameter As ProtocolValue) As Byte?
+            Return If(ProtocolValues.ContainsKey(parameter), ProtocolValues(parameter), Nothing)
+        End Function
+
         Public Function GetStatus(ByRef code As Byte) As Boolean
             Dim IsAnswering As Boolean = Answers
             Status = If(IsAnswering, ConnectionStatus.Success, ConnectionStatus.NotConnected)
@@ -121,6 +127,7 @@ Namespace RenleTro.RFID.ThingMagic
         End Function
 
         Public Function SetProtocolParameter(ByVal parameter As ProtocolValue, ByVal length As Byte, ByVal optionValue As Byte?, ByVal value As Byte?) As Boolean
+            If IsConnected Then ProtocolValues(parameter) = value
             Return IsConnected
         End Function
 

@@ -107,8 +107,10 @@ Public Class ReaderJobsTests
         Dim Batches As New System.Collections.Concurrent.ConcurrentQueue(Of List(Of RFIDTag))
         AddHandler Rdr.TagsRead, Sub(list) Batches.Enqueue(list)
         Rdr.Start()
+        Worker.Q = 7
         Worker.BeginTagRead()
         WaitFor(Function() Batches.Count >= 2)
+        Assert.Equal(New Byte?(7), Device.ProtocolParameter(ProtocolValue.Gen2Q))
         Assert.Equal({"E2003411B802011383257015, -58", "E2003411B802011383257016, -61"},
                      Batches.First().Select(Function(t) t.ToString()))
         Assert.True(Worker.AwaitCommandCompletion())

@@ -376,7 +376,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Call Reader.SetWritePower(CUShort(ReadPowerSetting * 100))
         Call Reader.SetAntennas(AntennaSet, AntennaSet)
         Call Reader.SetProtocolParameter(ProtocolValue.Gen2Session, CByte(5), Nothing, New Byte?(CByte(TagSession)))
-        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Q, CByte(5), New Byte?(CByte(0)), Nothing)
+        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Q, CByte(5), New Byte?(CByte(0)), New Byte?(QValue))
         Call Reader.SetProtocolParameter(ProtocolValue.Gen2Target, CByte(5), New Byte?(CByte(0)), New Byte?(CByte(TagTarget)))
         Call Reader.SetProtocolParameter(ProtocolValue.Gen2TagEncoding, CByte(5), Nothing, New Byte?(CByte(1)))
         ConfigPending = False
