@@ -152,9 +152,10 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
     End Sub
     Public Function AwaitCommandCompletion(Optional ByVal timeout As Integer = 1500) As Boolean
         Dim IsCompleted As Boolean = False
+        CommandAvailable.Reset()
         QueueStopCommand()
         ' CommandAvailable is auto-reset and set only when a ReadTagStop is processed. A stop
-        ' processed with no waiter leaves it set, so the next wait returns True at once.
+        ' processed with no waiter leaves it set, so it is cleared above before this stop is queued.
         If CommandAvailable.WaitOne(timeout, True) Then
             IsCompleted = True
         Else
