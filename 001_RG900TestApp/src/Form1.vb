@@ -6,6 +6,8 @@ Public Class Form1
             mRdr.Shutdown()
             mRdr = Nothing
             btnConnect.Text = "Connect"
+            InInventory = False
+            btnInventory.Text = "Start Inventory"
         Else
             mRdr = New RG900Reader(txtReaderSN.Text, txtLicense.Text)
             ' Handlers are attached before Start so that events raised while starting are not
