@@ -51,6 +51,12 @@ Public Class ReaderJobsTests
             Assert.NotEmpty(Form.txtLicense.Text)
             Assert.Equal("Disconnect", Form.btnConnect.Text)
             Assert.Equal("Disconnected", Form.lblReaderStatus.Text)
+            ' Not connected, Start Inventory and Set TxPower are refused and the program carries on.
+            Form.btnInventory.PerformClick()
+            Assert.Equal("Reader is not connected", Form.lblReaderStatus.Text)
+            Form.lblReaderStatus.Text = ""
+            Form.Button1.PerformClick()
+            Assert.Equal("Reader is not connected", Form.lblReaderStatus.Text)
             Form.Close()
         End Using
     End Sub

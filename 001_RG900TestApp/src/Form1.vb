@@ -66,20 +66,29 @@ Public Class Form1
     Private InInventory As Boolean = False
     Private Sub btnInventory_Click(sender As Object, e As EventArgs) Handles btnInventory.Click
         If mRdr Is Nothing Then Return
-        If InInventory Then
-            mRdr.StopInventory()
-            btnInventory.Text = "Start Inventory"
-            InInventory = False
-        Else
-            mRdr.StartInventory()
-            btnInventory.Text = "Stop Inventory"
-            InInventory = True
-        End If
+        Try
+            If InInventory Then
+                mRdr.StopInventory()
+                btnInventory.Text = "Start Inventory"
+                InInventory = False
+            Else
+                mRdr.StartInventory()
+                btnInventory.Text = "Stop Inventory"
+                InInventory = True
+            End If
+        Catch ex As LicenseException
+            ' A reader that is not connected refuses; the status shows why instead of the program ending.
+            lblReaderStatus.Text = ex.Message
+        End Try
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         If mRdr Is Nothing Then Return
         ' The control allows 10 to 23 in steps of 0.25, for example 22.25.
-        mRdr.SetTxPower(nudTxPower.Value)
+        Try
+            mRdr.SetTxPower(nudTxPower.Value)
+        Catch ex As LicenseException
+            lblReaderStatus.Text = ex.Message
+        End Try
     End Sub
 End Class
