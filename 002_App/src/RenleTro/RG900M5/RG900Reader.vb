@@ -21,7 +21,7 @@ Namespace RenleTro.RG900M5
             ' Handlers are attached once in the constructor and never detached here.
             AddHandler RfidCloud.ValidityChanged, AddressOf EmitLicenseInvalid
             AddHandler RfidCloud.ConnectionChanged, AddressOf EmitConnected
-            AddHandler RfidCloud.StatusChanged, AddressOf IsInvetoryiingChangedHadler
+            AddHandler RfidCloud.StatusChanged, AddressOf IsInventoryingChangedHandler
             AddHandler RfidCloud.TagsRead, AddressOf TagsReadUpdateHandler
 
         End Sub
@@ -38,11 +38,11 @@ Namespace RenleTro.RG900M5
                 Return
             End If
         End Sub
-        Private Sub EmitConnected(ByVal sender As Boolean)
-            RaiseEvent ConnectionStatusChanged(sender)
+        Private Sub EmitConnected(ByVal IsConnected As Boolean)
+            RaiseEvent ConnectionStatusChanged(IsConnected)
         End Sub
 
-        Private Sub IsInvetoryiingChangedHadler()
+        Private Sub IsInventoryingChangedHandler()
 
         End Sub
 
@@ -51,7 +51,7 @@ Namespace RenleTro.RG900M5
         End Sub
 
         Public Sub Shutdown()
-            Dim runSuccessful As Boolean = RfidCloud.Shutdown(False)
+            RfidCloud.Shutdown(False)
         End Sub
 
         ''' <summary>
