@@ -179,7 +179,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                     IsTerminated = True
                     ' Resetting the stop event stops the read loop; Continue Do goes to the Loop
                     ' Until test, so the loop exits at once.
-                    Dim SuccessfulReset = StopEvent.Reset()
+                    StopEvent.Reset()
                     Continue Do
                 End If
                 ' IsPaused is True only while connected, so every pass without a connection
@@ -211,7 +211,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                     Case System.Threading.WaitHandle.WaitTimeout
                         If Not Reader.GetStatus(ResultCode) Then
                             SetState(ReaderState.NotReady)
-                            Dim Reserved As Integer = CloseReader()
+                            CloseReader()
                         End If
 
                 End Select
@@ -228,16 +228,16 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Select Case command.Type
             Case CommandType.ReadTagStart
                 ApplyConfiguration()
-                Dim SuccessfulStart = StopEvent.Set()
+                StopEvent.Set()
                 SetState(ReaderState.Reading)
             Case CommandType.ReadTag
                 ' The payload is converted to a UShort timeout; a value outside 0 to 65535 throws,
                 ' and the main loop catches it.
                 ReadTags(CUShort(command.Payload))
             Case CommandType.ReadTagStop
-                Dim SuccessfulStop = StopEvent.Reset()
+                StopEvent.Reset()
                 SetState(ReaderState.Stopped)
-                Dim res = CommandAvailable.Set()
+                CommandAvailable.Set()
             Case CommandType.TagRead
         End Select
     End Sub
@@ -250,9 +250,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         CurrentState = state
     End Sub
     Private Sub TryConnect() 'Get Serial Number
-        Dim Res% 
         Dim ErrMsg$ = Nothing
-        Res = 0
         SetState(ReaderState.NotReady)
         If String.IsNullOrEmpty(ReaderUri) AndAlso Not FindDevice(DeviceSerial, ErrMsg) Then
             Thread.Sleep(1000)
@@ -417,7 +415,6 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                 IsSerialNumberFound = False
             Else
                 Dim Devices As List(Of FTDI.DeviceInfo) = New List(Of FTDI.DeviceInfo)()
-                Dim Temp As UInteger = 0
                 If FTDI.GetDeviceList(Devices, FTDI.StatusCode.OK) Then
                     For Each Device As FTDI.DeviceInfo In Devices
                         ' The serial match ignores case; when the list is read but nothing
