@@ -84,7 +84,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         End Set
     End Property
 
-    Public ReadOnly Property IsPaused As Boolean
+    Public ReadOnly Property IsReaderConnected As Boolean
         Get
             If (Reader Is Nothing) OrElse (Not Reader.IsConnected) Then Return False
             Return True
@@ -182,9 +182,9 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                     StopEvent.Reset()
                     Continue Do
                 End If
-                ' IsPaused is True only while connected, so every pass without a connection
-                ' retries the connection, with a one-second sleep on each failure.
-                If Not IsPaused Then
+                ' Every pass without a connected reader retries the connection, with a one-second
+                ' sleep on each failure.
+                If Not IsReaderConnected Then
                     TryConnect()
                     Continue Do
                 End If
@@ -207,7 +207,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                         ReadTags()
                     ' With no signal and no reading, the wait times out and the reader's status is
                     ' polled; if that fails the reader is closed and the next pass reconnects
-                    ' because IsPaused is then False.
+                    ' because IsReaderConnected is then False.
                     Case System.Threading.WaitHandle.WaitTimeout
                         If Not Reader.GetStatus(ResultCode) Then
                             SetState(ReaderState.NotReady)
