@@ -8,7 +8,7 @@ Imports RenleTro.Threading
 Namespace App
 Friend NotInheritable Class RfidReader : Inherits ThreadManager
 #Region "Private Members"
-    Protected AntennaNumber As Integer = 1
+    Protected WaitTimeoutMs As Integer = 1
     Protected Reader As New MercuryComm()
     Protected ReaderUri As String = ""
     Protected DeviceSerial As String = ""
@@ -198,7 +198,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
                 ' The stop event is manual-reset, so while reading it stays signalled and this
                 ' wait returns index 2 on every pass, making ReadTags run back to back until a
                 ' ReadTagStop resets it.
-                RC = System.Threading.WaitHandle.WaitAny(WaitHandles, AntennaNumber, True)
+                RC = System.Threading.WaitHandle.WaitAny(WaitHandles, WaitTimeoutMs, True)
                 Select Case RC
                     ' Terminate and queued items need no action here; the next pass checks the
                     ' terminate event and drains the queue at the top of the loop.
@@ -469,20 +469,20 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         RaiseEvent TagsRead(Me, TagCollection)
     End Sub
     Public Shared Function TryOpenReader(ByVal address As String) As Boolean
-        Dim IsRegionCodeSelected As Boolean = True
+        Dim IsOpened As Boolean = True
         Dim mrcm As MercuryComm = New MercuryComm()
         Try
             ' This uses its own connection and never touches the worker's reader; any exception is
             ' reported as False.
             mrcm.Connect(address)
-            IsRegionCodeSelected = mrcm.IsConnected
+            IsOpened = mrcm.IsConnected
             mrcm.Disconnect()
             mrcm = Nothing
         Catch ex As Exception
-            IsRegionCodeSelected = False
+            IsOpened = False
 
         End Try
-        Return IsRegionCodeSelected
+        Return IsOpened
     End Function
     Public Shared Function IsPowerInRange(ByVal power As Double) As Boolean
         ' The double negation reduces to MinimumPower <= power And power <= MaximumPower, with
