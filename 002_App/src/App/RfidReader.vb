@@ -374,10 +374,10 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Call Reader.SetReadPower(CUShort(ReadPowerSetting * 100))
         Call Reader.SetWritePower(CUShort(ReadPowerSetting * 100))
         Call Reader.SetAntennas(AntennaSet, AntennaSet)
-        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Session, CByte(5), Nothing, New Byte?(CByte(TagSession)))
-        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Q, CByte(5), New Byte?(CByte(0)), New Byte?(QValue))
-        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Target, CByte(5), New Byte?(CByte(0)), New Byte?(CByte(TagTarget)))
-        Call Reader.SetProtocolParameter(ProtocolValue.Gen2TagEncoding, CByte(5), Nothing, New Byte?(CByte(1)))
+        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Session, 5, Nothing, New Byte?(CByte(TagSession)))
+        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Q, 5, New Byte?(0), New Byte?(QValue))
+        Call Reader.SetProtocolParameter(ProtocolValue.Gen2Target, 5, New Byte?(0), New Byte?(CByte(TagTarget)))
+        Call Reader.SetProtocolParameter(ProtocolValue.Gen2TagEncoding, 5, Nothing, New Byte?(1))
         ConfigPending = False
     End Sub
     Private Function SelectFirstDevice(ByRef serial As String, ByRef errorMessage As String) As Boolean
@@ -385,7 +385,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Dim FTDI_Result As FTDI.StatusCode = FTDI.StatusCode.OK
         Dim NumOfDevices As UInt32 = 0
         If FTDI.GetNumberOfDevices(NumOfDevices, FTDI_Result) Then
-            If CULng(NumOfDevices) = 0 Then
+            If NumOfDevices = 0 Then
                 errorMessage = "No devices connected"
                 IsSelected = False
             Else
@@ -410,7 +410,7 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Dim FTDI_Result As FTDI.StatusCode = FTDI.StatusCode.OK
         Dim NumOfDevices As UInt32 = 0
         If FTDI.GetNumberOfDevices(NumOfDevices, FTDI_Result) Then
-            If CULng(NumOfDevices) = 0 Then
+            If NumOfDevices = 0 Then
                 errorMessage = "No devices connected"
                 IsSerialNumberFound = False
             Else
