@@ -485,10 +485,8 @@ Friend NotInheritable Class RfidReader : Inherits ThreadManager
         Return IsOpened
     End Function
     Public Shared Function IsPowerInRange(ByVal power As Double) As Boolean
-        ' The double negation reduces to MinimumPower <= power And power <= MaximumPower, with
-        ' both ends inclusive; NaN gives False.
-        Return (Not MinimumPower <= power) = False And _
-               (Not power <= MaximumPower) = False
+        ' Both ends are inclusive; NaN gives False.
+        Return MinimumPower <= power AndAlso power <= MaximumPower
     End Function
 #End Region 
 
